@@ -1,0 +1,114 @@
+Option Compare Text
+Imports System.Xml.Serialization
+
+''' <summary>
+''' XmlSerializer writes this class to the settings file. Only the public fields are saved, so the
+''' private fntTest is never stored.
+''' </summary>
+Public Class fontSetteingClass
+    Public defaultFontName As String
+    Public defaultFontSize As Integer
+    Public defaultFontColorName As String
+    Public defaultFontStyle As String
+    Public strongFontName As String
+    Public strongFontSize As Integer
+    Public strongFontColorName As String
+    Public strongFontStyle As String
+    Private fntTest As New Font("MS UI Gothic", 9, FontStyle.Regular)
+
+    Public Sub initialize(ByVal strFont As Font, ByVal intFontSize As Integer)
+        Dim strTempFont As New Font("MS UI Gothic", 9, FontStyle.Regular)
+        Dim bigTempFont As New Font("MS UI Gothic", 9, FontStyle.Regular)
+
+        ' Both temporary fonts are replaced by the argument here, so the default and heading fonts
+        ' start with the same name and style.
+        strTempFont = strFont
+        bigTempFont = strFont
+
+        defaultFontName = strTempFont.Name.ToString()
+        strongFontName = bigTempFont.Name.ToString()
+        defaultFontSize = intFontSize
+        ' Headings start at twice the body size. For example, 9 points gives 18 points.
+        strongFontSize = intFontSize * 2
+        defaultFontColorName = "Black"
+        strongFontColorName = "Black"
+        defaultFontStyle = strTempFont.Style.ToString()
+        strongFontStyle = bigTempFont.Style.ToString()
+    End Sub
+
+    Public Sub infomation()
+        Dim strCommonFontSet As String
+        strCommonFontSet = defaultFontName & ":" & defaultFontSize.ToString() & vbLf & vbCr & strongFontName & ":" & strongFontSize.ToString()
+        MsgBox(strCommonFontSet)
+    End Sub
+    Public Sub defaultSet(ByVal tempFont As Font, ByVal tempFontColor As String)
+        Dim intStart As Integer
+        ' Color.ToString() gives text such as "Color [Red]". Removing everything up to and
+        ' including "[", and then the last character, leaves "Red" for Color.FromName.
+        intStart = InStr(tempFontColor, "[")
+        tempFontColor = tempFontColor.Remove(0, intStart)
+        tempFontColor = tempFontColor.Remove(tempFontColor.Length - 1, 1)
+        defaultFontName = tempFont.Name.ToString()
+        ' SizeInPoints is a Single, but the field is an Integer, so a fractional size such as 10.5
+        ' is stored as a whole number.
+        defaultFontSize = tempFont.SizeInPoints
+        defaultFontColorName = tempFontColor
+        defaultFontStyle = tempFont.Style.ToString()
+    End Sub
+    Public Sub strongSet(ByVal tempFont As Font, ByVal tempFontColor As String)
+        Dim intStart As Integer
+        intStart = InStr(tempFontColor, "[")
+        tempFontColor = tempFontColor.Remove(0, intStart)
+        tempFontColor = tempFontColor.Remove(tempFontColor.Length - 1, 1)
+        strongFontName = tempFont.Name.ToString()
+        strongFontSize = tempFont.SizeInPoints
+        strongFontColorName = tempFontColor
+        strongFontStyle = tempFont.Style.ToString()
+    End Sub
+    ''' <summary>
+    ''' This turns the text from FontStyle.ToString() back into flags. For example, "Bold,
+    ''' Underline" gives Bold (1) + Underline (4) = 5. Each flag is added at most once, so + works
+    ''' like Or.
+    ''' </summary>
+    Public Function defaultFontStyleGet() As FontStyle
+        Dim fontStyleSet As FontStyle
+        fntTest = New Font("MS UI Gothic", 9, FontStyle.Regular)
+        ' A missing or one-character style falls back to fntTest's style, which is Regular.
+        If Not IsNothing(defaultFontStyle) Then
+            If defaultFontStyle.Length > 1 Then
+                If defaultFontStyle.IndexOf("Bold") >= 0 Then fontStyleSet = fontStyleSet + FontStyle.Bold
+                If defaultFontStyle.IndexOf("Italic") >= 0 Then fontStyleSet = fontStyleSet + FontStyle.Italic
+                If defaultFontStyle.IndexOf("Strikeout") >= 0 Then fontStyleSet = fontStyleSet + FontStyle.Strikeout
+                If defaultFontStyle.IndexOf("Underline") >= 0 Then fontStyleSet = fontStyleSet + FontStyle.Underline
+            Else
+                fontStyleSet = fntTest.Style
+            End If
+        Else
+            fontStyleSet = fntTest.Style
+        End If
+
+        Return fontStyleSet
+    End Function
+
+    ''' <summary>
+    ''' This is the same as defaultFontStyleGet, but it reads the heading style.
+    ''' </summary>
+    Public Function strongFontStyleGet() As FontStyle
+        Dim fontStyleTempSet As FontStyle
+        fntTest = New Font("MS UI Gothic", 9, FontStyle.Regular)
+        If Not IsNothing(strongFontStyle) Then
+            If strongFontStyle.Length > 1 Then
+                If strongFontStyle.IndexOf("Bold") >= 0 Then fontStyleTempSet = fontStyleTempSet + FontStyle.Bold
+                If strongFontStyle.IndexOf("Italic") >= 0 Then fontStyleTempSet = fontStyleTempSet + FontStyle.Italic
+                If strongFontStyle.IndexOf("Strikeout") >= 0 Then fontStyleTempSet = fontStyleTempSet + FontStyle.Strikeout
+                If strongFontStyle.IndexOf("Underline") >= 0 Then fontStyleTempSet = fontStyleTempSet + FontStyle.Underline
+            Else
+                fontStyleTempSet = fntTest.Style
+            End If
+        Else
+            fontStyleTempSet = fntTest.Style
+        End If
+
+        Return fontStyleTempSet
+    End Function
+End Class
