@@ -1,5 +1,3 @@
-Imports System.Reflection
-
 ''' <summary>
 ''' The jobs of wz2txt, run the way a user runs them: start.Main() shows the window while a timer
 ''' clicks the menus, answers the dialogs and ends with ファイル > 終了. The tests share start's form
