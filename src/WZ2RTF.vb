@@ -103,6 +103,7 @@ Public Class WZ2RTF
                     End If
                     FileViewRichTextbox.Text &= strTempReader & vbCr & vbLf
                 Loop
+                myReader.Close()
                 myStream.Close()
             End If
         End If
@@ -124,15 +125,16 @@ Public Class WZ2RTF
         If (UBound(BigFont) > 0) Then
             For i = 0 To UBound(BigFont)
                 If Not IsNothing(BigFont(i)) Then
-                    ' The search resumes after the previous match, so a repeated heading text
-                    ' matches its next occurrence rather than the first one.
+                    ' The search resumes after the previous numbered match, so a repeated heading
+                    ' text matches its next occurrence rather than the first one.
                     intStart = FileViewRichTextbox.Text.IndexOf(BigFont(i), intStart)
                     If intStart <> -1 Then
                         FileViewRichTextbox.Select(intStart, Len(BigFont(i)))
                         FileViewRichTextbox.SelectionFont = strongFont
                         FileViewRichTextbox.SelectionColor = strongColor
                     End If
-                    intStart = intStart + Len(BigFont(i))
+                    ' Slot 0 may stand after the numbered headings, so their search starts at the top.
+                    If i = 0 Then intStart = 0 Else intStart = intStart + Len(BigFont(i))
                 End If
             Next
         End If

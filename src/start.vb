@@ -48,11 +48,11 @@ Module start
 
     Public Sub SetteingLoad()
         Dim serializer As New XmlSerializer(GetType(fontSetteingClass))
-        Dim fs As New FileStream(str, FileMode.Open)
-        ' This replaces the settings object. Fields absent from the XML keep their defaults
-        ' (Nothing or 0).
-        clsFontSetteing = CType(serializer.Deserialize(fs), fontSetteingClass)
-        fs.Close()
+        Using fs As New FileStream(str, FileMode.Open)
+            ' This replaces the settings object. Fields absent from the XML keep their defaults
+            ' (Nothing or 0).
+            clsFontSetteing = CType(serializer.Deserialize(fs), fontSetteingClass)
+        End Using
     End Sub
 
     Public Function DefaultFontSet() As Boolean
@@ -61,6 +61,7 @@ Module start
         Dim TempFont As New Font(clsFontSetteing.defaultFontName, CSng(clsFontSetteing.defaultFontSize), clsFontSetteing.defaultFontStyleGet())
 
         fntSetteing.Font = CType(TempFont.Clone, Font)
+        TempFont.Dispose()
         fntSetteing.Color = Color.FromName(clsFontSetteing.defaultFontColorName.ToString())
 
         fntSetteing.FontMustExist = True
@@ -86,6 +87,7 @@ Module start
         Dim TempFont As New Font(clsFontSetteing.strongFontName, CSng(clsFontSetteing.strongFontSize), clsFontSetteing.strongFontStyleGet())
 
         fntSetteing.Font = CType(TempFont.Clone, Font)
+        TempFont.Dispose()
         fntSetteing.Color = Color.FromName(clsFontSetteing.strongFontColorName.ToString())
 
         fntSetteing.FontMustExist = True

@@ -140,14 +140,16 @@ Public Class JobTests
         Assert.Equal(Color.Black, start.frmMain.strongColor)
     End Sub
 
-    ' Job 2, with counters that restart under a shallower heading and ".." left plain.
+    ' Job 2, with counters that restart under a shallower heading, ".." left plain, and a last
+    ' single-dot heading after the numbered ones.
     <Fact>
     Public Sub OpenNumbersTheHeadingsAndSetsThemInTheHeadingFont()
         File.Delete(settingsPath)
-        RunMain(Sub() OpenText(".Title", "..A", "body", "...B", "..C", "...D", ".."))
-        Assert.Equal("Title|1.A|body|1-1.B|2.C|2-1.D|..|", box.Text.Replace(vbCrLf, "|"))
+        RunMain(Sub() OpenText(".Title", "..A", "body", "...B", "..C", "...D", "..", ".End"))
+        Assert.Equal("Title|1.A|body|1-1.B|2.C|2-1.D|..|End|", box.Text.Replace(vbCrLf, "|"))
         Assert.StartsWith(textPath, start.frmMain.Text)
-        Assert.Equal(start.frmMain.strongFont.Size, FontAt("Title").Size)
+        Assert.Equal(start.frmMain.strongFont.Size, FontAt("End").Size)
+        Assert.Equal(start.frmMain.strongFont.Size, FontAt("1.A").Size)
         Assert.Equal(start.frmMain.strongFont.Size, FontAt("2-1.D").Size)
         Assert.Equal(box.Font.Size, FontAt("body").Size)
         Assert.Equal(box.Font.Size, FontAt("..").Size)
