@@ -1,8 +1,8 @@
 Partial Class WZ2RTF
     Inherits System.Windows.Forms.Form
     Friend WithEvents mainMenu As System.Windows.Forms.MainMenu
-    Friend WithEvents MenuItem2 As System.Windows.Forms.MenuItem
-    Friend WithEvents MenuItem1 As System.Windows.Forms.MenuItem
+    Friend WithEvents strongFontMenuItem As System.Windows.Forms.MenuItem
+    Friend WithEvents defaultFontMenuItem As System.Windows.Forms.MenuItem
     Friend WithEvents OpenFileDialog1 As System.Windows.Forms.OpenFileDialog
     Friend WithEvents FileViewRichTextbox As System.Windows.Forms.RichTextBox
     Friend WithEvents fileMenuItem As System.Windows.Forms.MenuItem
@@ -36,8 +36,8 @@ Partial Class WZ2RTF
         Me.fileSaveMenuItem = New System.Windows.Forms.MenuItem
         Me.appEndMenuItem = New System.Windows.Forms.MenuItem
         Me.fontMenuItem = New System.Windows.Forms.MenuItem
-        Me.MenuItem1 = New System.Windows.Forms.MenuItem
-        Me.MenuItem2 = New System.Windows.Forms.MenuItem
+        Me.defaultFontMenuItem = New System.Windows.Forms.MenuItem
+        Me.strongFontMenuItem = New System.Windows.Forms.MenuItem
         Me.SuspendLayout()
         '
         'FileViewRichTextbox
@@ -83,18 +83,18 @@ Partial Class WZ2RTF
         'fontMenuItem
         '
         Me.fontMenuItem.Index = 1
-        Me.fontMenuItem.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.MenuItem1, Me.MenuItem2})
+        Me.fontMenuItem.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.defaultFontMenuItem, Me.strongFontMenuItem})
         Me.fontMenuItem.Text = "フォント(&E)"
         '
-        'MenuItem1
+        'defaultFontMenuItem
         '
-        Me.MenuItem1.Index = 0
-        Me.MenuItem1.Text = "地の文のフォント"
+        Me.defaultFontMenuItem.Index = 0
+        Me.defaultFontMenuItem.Text = "地の文のフォント"
         '
-        'MenuItem2
+        'strongFontMenuItem
         '
-        Me.MenuItem2.Index = 1
-        Me.MenuItem2.Text = "章立て文字のフォント"
+        Me.strongFontMenuItem.Index = 1
+        Me.strongFontMenuItem.Text = "章立て文字のフォント"
         '
         'WZ2RTF
         '

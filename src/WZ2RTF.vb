@@ -176,7 +176,7 @@ Public Class WZ2RTF
         rtfTextSave()
     End Sub
 
-    Private Sub MenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem1.Click
+    Private Sub defaultFontMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles defaultFontMenuItem.Click
         '地の文のフォント
         If start.DefaultFontSet() = True Then
             ' Settings are written to disk every time a dialog is accepted.
@@ -189,7 +189,7 @@ Public Class WZ2RTF
         End If
     End Sub
 
-    Private Sub MenuItem2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem2.Click
+    Private Sub strongFontMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles strongFontMenuItem.Click
         '章立て
         If start.StrongFontSet() = True Then
             start.SettingSave()
