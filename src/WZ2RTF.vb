@@ -29,14 +29,14 @@ Public Class WZ2RTF
     Private Sub wzTextOpen()
         Dim myStream As FileStream
         Dim oFileDialog As New OpenFileDialog()
-        Dim strTempFileName As String
-        Dim tempFontArray(0) As Integer
+        Dim strHeadingNumber As String
+        Dim intHeadingCount(0) As Integer
         Dim intLoopNum As Integer
-        Dim intGetBaseFont As Integer
+        Dim intHeadingLevel As Integer
         Dim strSearchLetter As String = "."
         Dim i As Integer
 
-        intGetBaseFont = 0
+        intHeadingLevel = 0
         oFileDialog.InitialDirectory = "c:\"
         oFileDialog.Filter = "txt files (*.txt)|*.txt"
         oFileDialog.FilterIndex = 2
@@ -64,36 +64,36 @@ Public Class WZ2RTF
 
                 Do While (myReader.Peek <> -1)
                     strTempReader = myReader.ReadLine.ToString()
-                    intGetBaseFont = 1
+                    intHeadingLevel = 1
                     ' A line is a heading only when its first character is a dot and it has more
                     ' than 2 characters, so ".." stays plain text.
-                    If (InStr(strTempReader, strSearchLetter, CompareMethod.Text) = intGetBaseFont And Len(strTempReader) > 2) Then
+                    If (InStr(strTempReader, strSearchLetter, CompareMethod.Text) = intHeadingLevel And Len(strTempReader) > 2) Then
                         ' This counts the leading dots. For "...Intro" the loop stops at position
                         ' 4, and subtracting 2 gives level 2.
-                        While intGetBaseFont <= Len(strTempReader) AndAlso GetChar(strTempReader, intGetBaseFont) = strSearchLetter
-                            intGetBaseFont = intGetBaseFont + 1
+                        While intHeadingLevel <= Len(strTempReader) AndAlso GetChar(strTempReader, intHeadingLevel) = strSearchLetter
+                            intHeadingLevel = intHeadingLevel + 1
                         End While
-                        intGetBaseFont = intGetBaseFont - 2
+                        intHeadingLevel = intHeadingLevel - 2
                         ' When a shallower heading follows, ReDim Preserve shrinks the array.
                         ' Deeper counters are dropped, so they restart at 1.
-                        ReDim Preserve tempFontArray(intGetBaseFont)
-                        tempFontArray(intGetBaseFont) = tempFontArray(intGetBaseFont) + 1
-                        If intGetBaseFont > 0 Then
-                            strTempFileName = ""
+                        ReDim Preserve intHeadingCount(intHeadingLevel)
+                        intHeadingCount(intHeadingLevel) = intHeadingCount(intHeadingLevel) + 1
+                        If intHeadingLevel > 0 Then
+                            strHeadingNumber = ""
                             ' Index 0, the single-dot count, is not part of the number. For
                             ' example, "..A", "...B", "..C", "...D" become "1.A", "1-1.B", "2.C",
                             ' "2-1.D".
-                            For intLoopNum = 1 To intGetBaseFont
-                                strTempFileName = strTempFileName & tempFontArray(intLoopNum).ToString & "-"
+                            For intLoopNum = 1 To intHeadingLevel
+                                strHeadingNumber = strHeadingNumber & intHeadingCount(intLoopNum).ToString & "-"
                             Next
-                            strTempFileName = (strTempFileName.Remove(strTempFileName.Length - 1, 1)) & "."
+                            strHeadingNumber = (strHeadingNumber.Remove(strHeadingNumber.Length - 1, 1)) & "."
                             ' Level + 1 characters are exactly the leading dots being replaced by
                             ' the number.
-                            strTempReader = strTempFileName & strTempReader.Remove(0, intGetBaseFont + 1)
+                            strTempReader = strHeadingNumber & strTempReader.Remove(0, intHeadingLevel + 1)
                             i = UBound(strBigFont) + 1
                             ReDim Preserve strBigFont(i) '配列を1つ広げる
                             strBigFont(i) = strTempReader
-                        ElseIf intGetBaseFont = 0 Then
+                        ElseIf intHeadingLevel = 0 Then
                             ' Each single-dot heading overwrites slot 0, so only the last one is
                             ' kept.
                             strTempReader = strTempReader.Remove(0, 1)
