@@ -10,16 +10,16 @@ Imports System.Xml.Serialization
 Module start
     Public clsFontSetteing As New fontSetteingClass
     Public frmMain As New WZ2RTF
-    Dim str As String
+    Dim strSettingFile As String
 
     Sub Main()
         Dim TempFontStyle As New FontStyle
 
-        str = Assembly.GetCallingAssembly.Location.ToString()
+        strSettingFile = Assembly.GetCallingAssembly.Location.ToString()
         ' The settings file sits beside the executable.
-        str = Path.GetDirectoryName(str) + "\FontSetteing.xml"
+        strSettingFile = Path.GetDirectoryName(strSettingFile) + "\FontSetteing.xml"
 
-        If File.Exists(str) = True Then
+        If File.Exists(strSettingFile) = True Then
             SetteingLoad()
         Else
             ' Without a settings file, both fonts come from the form's font in black, and headings
@@ -40,7 +40,7 @@ Module start
     Public Sub SettingSave()
         Dim serializer As New XmlSerializer(GetType(fontSetteingClass))
         ' FileMode.Create replaces the whole file on every save.
-        Dim fs As Object = New FileStream(str, FileMode.Create)
+        Dim fs As Object = New FileStream(strSettingFile, FileMode.Create)
         serializer.Serialize(fs, clsFontSetteing)
         fs.Close()
     End Sub
@@ -48,7 +48,7 @@ Module start
 
     Public Sub SetteingLoad()
         Dim serializer As New XmlSerializer(GetType(fontSetteingClass))
-        Using fs As New FileStream(str, FileMode.Open)
+        Using fs As New FileStream(strSettingFile, FileMode.Open)
             ' This replaces the settings object. Fields absent from the XML keep their defaults
             ' (Nothing or 0).
             clsFontSetteing = CType(serializer.Deserialize(fs), fontSetteingClass)
