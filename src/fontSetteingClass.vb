@@ -2,8 +2,7 @@ Option Compare Text
 Imports System.Xml.Serialization
 
 ''' <summary>
-''' XmlSerializer writes this class to the settings file. Only the public fields are saved, so the
-''' private fntTest is never stored.
+''' XmlSerializer writes this class to the settings file. Only the public fields are saved.
 ''' </summary>
 Public Class fontSetteingClass
     Public defaultFontName As String
@@ -14,26 +13,18 @@ Public Class fontSetteingClass
     Public strongFontSize As Integer
     Public strongFontColorName As String
     Public strongFontStyle As String
-    Private fntTest As New Font("MS UI Gothic", 9, FontStyle.Regular)
 
-    Public Sub initialize(ByVal strFont As Font, ByVal intFontSize As Integer)
-        Dim strTempFont As New Font("MS UI Gothic", 9, FontStyle.Regular)
-        Dim bigTempFont As New Font("MS UI Gothic", 9, FontStyle.Regular)
-
-        ' Both temporary fonts are replaced by the argument here, so the default and heading fonts
-        ' start with the same name and style.
-        strTempFont = strFont
-        bigTempFont = strFont
-
-        defaultFontName = strTempFont.Name.ToString()
-        strongFontName = bigTempFont.Name.ToString()
+    Public Sub initialize(ByVal tempFont As Font, ByVal intFontSize As Integer)
+        ' The default and heading fonts start with the same name and style.
+        defaultFontName = tempFont.Name
+        strongFontName = tempFont.Name
         defaultFontSize = intFontSize
         ' Headings start at twice the body size. For example, 9 points gives 18 points.
         strongFontSize = intFontSize * 2
         defaultFontColorName = "Black"
         strongFontColorName = "Black"
-        defaultFontStyle = strTempFont.Style.ToString()
-        strongFontStyle = bigTempFont.Style.ToString()
+        defaultFontStyle = tempFont.Style.ToString()
+        strongFontStyle = tempFont.Style.ToString()
     End Sub
 
     Public Sub infomation()
@@ -48,7 +39,7 @@ Public Class fontSetteingClass
         intStart = InStr(tempFontColor, "[")
         tempFontColor = tempFontColor.Remove(0, intStart)
         tempFontColor = tempFontColor.Remove(tempFontColor.Length - 1, 1)
-        defaultFontName = tempFont.Name.ToString()
+        defaultFontName = tempFont.Name
         ' SizeInPoints is a Single, but the field is an Integer, so a fractional size such as 10.5
         ' is stored as a whole number.
         defaultFontSize = tempFont.SizeInPoints
@@ -60,7 +51,7 @@ Public Class fontSetteingClass
         intStart = InStr(tempFontColor, "[")
         tempFontColor = tempFontColor.Remove(0, intStart)
         tempFontColor = tempFontColor.Remove(tempFontColor.Length - 1, 1)
-        strongFontName = tempFont.Name.ToString()
+        strongFontName = tempFont.Name
         strongFontSize = tempFont.SizeInPoints
         strongFontColorName = tempFontColor
         strongFontStyle = tempFont.Style.ToString()
@@ -72,8 +63,7 @@ Public Class fontSetteingClass
     ''' </summary>
     Public Function defaultFontStyleGet() As FontStyle
         Dim fontStyleSet As FontStyle
-        fntTest = New Font("MS UI Gothic", 9, FontStyle.Regular)
-        ' A missing or one-character style falls back to fntTest's style, which is Regular.
+        ' A missing or one-character style falls back to Regular.
         If Not IsNothing(defaultFontStyle) Then
             If defaultFontStyle.Length > 1 Then
                 If defaultFontStyle.IndexOf("Bold") >= 0 Then fontStyleSet = fontStyleSet + FontStyle.Bold
@@ -81,10 +71,10 @@ Public Class fontSetteingClass
                 If defaultFontStyle.IndexOf("Strikeout") >= 0 Then fontStyleSet = fontStyleSet + FontStyle.Strikeout
                 If defaultFontStyle.IndexOf("Underline") >= 0 Then fontStyleSet = fontStyleSet + FontStyle.Underline
             Else
-                fontStyleSet = fntTest.Style
+                fontStyleSet = FontStyle.Regular
             End If
         Else
-            fontStyleSet = fntTest.Style
+            fontStyleSet = FontStyle.Regular
         End If
 
         Return fontStyleSet
@@ -95,7 +85,6 @@ Public Class fontSetteingClass
     ''' </summary>
     Public Function strongFontStyleGet() As FontStyle
         Dim fontStyleTempSet As FontStyle
-        fntTest = New Font("MS UI Gothic", 9, FontStyle.Regular)
         If Not IsNothing(strongFontStyle) Then
             If strongFontStyle.Length > 1 Then
                 If strongFontStyle.IndexOf("Bold") >= 0 Then fontStyleTempSet = fontStyleTempSet + FontStyle.Bold
@@ -103,10 +92,10 @@ Public Class fontSetteingClass
                 If strongFontStyle.IndexOf("Strikeout") >= 0 Then fontStyleTempSet = fontStyleTempSet + FontStyle.Strikeout
                 If strongFontStyle.IndexOf("Underline") >= 0 Then fontStyleTempSet = fontStyleTempSet + FontStyle.Underline
             Else
-                fontStyleTempSet = fntTest.Style
+                fontStyleTempSet = FontStyle.Regular
             End If
         Else
-            fontStyleTempSet = fntTest.Style
+            fontStyleTempSet = FontStyle.Regular
         End If
 
         Return fontStyleTempSet
