@@ -48,7 +48,7 @@ Public Class WZ2RTF
             ReDim strBigFont(0)
             myStream = oFileDialog.OpenFile()
 
-            strFileName = myStream.Name.ToString
+            strFileName = myStream.Name
             With FileViewRichTextbox
                 .Visible = False
             End With
@@ -63,7 +63,7 @@ Public Class WZ2RTF
                 FileViewRichTextbox.Clear()
 
                 Do While (myReader.Peek <> -1)
-                    strTempReader = myReader.ReadLine.ToString()
+                    strTempReader = myReader.ReadLine()
                     intHeadingLevel = 1
                     ' A line is a heading only when its first character is a dot and it has more
                     ' than 2 characters, so ".." stays plain text.
@@ -157,7 +157,7 @@ Public Class WZ2RTF
 
         If oFileDialog.ShowDialog() = DialogResult.OK Then
             Me.Text = oFileDialog.FileName & "     -" & Me.Name
-            FileViewRichTextbox.SaveFile(oFileDialog.FileName.ToString, RichTextBoxStreamType.RichText)
+            FileViewRichTextbox.SaveFile(oFileDialog.FileName, RichTextBoxStreamType.RichText)
         End If
     End Sub
 

@@ -13,9 +13,7 @@ Module start
     Dim strSettingFile As String
 
     Sub Main()
-        Dim TempFontStyle As New FontStyle
-
-        strSettingFile = Assembly.GetCallingAssembly.Location.ToString()
+        strSettingFile = Assembly.GetCallingAssembly.Location
         ' The settings file sits beside the executable.
         strSettingFile = Path.GetDirectoryName(strSettingFile) + "\FontSetteing.xml"
 
@@ -28,7 +26,7 @@ Module start
         End If
 
         frmMain.FileViewRichTextbox.Font = New Font(clsFontSetteing.defaultFontName, clsFontSetteing.defaultFontSize, clsFontSetteing.defaultFontStyleGet())
-        frmMain.FileViewRichTextbox.ForeColor = Color.FromName(clsFontSetteing.defaultFontColorName.ToString())
+        frmMain.FileViewRichTextbox.ForeColor = Color.FromName(clsFontSetteing.defaultFontColorName)
         frmMain.strongFont = New Font(clsFontSetteing.strongFontName, clsFontSetteing.strongFontSize, clsFontSetteing.strongFontStyleGet())
         frmMain.strongColor = Color.FromName(clsFontSetteing.strongFontColorName)
 
@@ -40,7 +38,7 @@ Module start
     Public Sub SettingSave()
         Dim serializer As New XmlSerializer(GetType(fontSetteingClass))
         ' FileMode.Create replaces the whole file on every save.
-        Dim fs As Object = New FileStream(strSettingFile, FileMode.Create)
+        Dim fs As New FileStream(strSettingFile, FileMode.Create)
         serializer.Serialize(fs, clsFontSetteing)
         fs.Close()
     End Sub
@@ -58,11 +56,8 @@ Module start
     Public Function DefaultFontSet() As Boolean
         Dim fntSetteing As New FontDialog
         ' The dialog opens showing the currently stored font.
-        Dim TempFont As New Font(clsFontSetteing.defaultFontName, CSng(clsFontSetteing.defaultFontSize), clsFontSetteing.defaultFontStyleGet())
-
-        fntSetteing.Font = CType(TempFont.Clone, Font)
-        TempFont.Dispose()
-        fntSetteing.Color = Color.FromName(clsFontSetteing.defaultFontColorName.ToString())
+        fntSetteing.Font = New Font(clsFontSetteing.defaultFontName, clsFontSetteing.defaultFontSize, clsFontSetteing.defaultFontStyleGet())
+        fntSetteing.Color = Color.FromName(clsFontSetteing.defaultFontColorName)
 
         fntSetteing.FontMustExist = True
         fntSetteing.AllowVerticalFonts = False
@@ -84,11 +79,8 @@ Module start
 
     Public Function StrongFontSet() As Boolean
         Dim fntSetteing As New FontDialog
-        Dim TempFont As New Font(clsFontSetteing.strongFontName, CSng(clsFontSetteing.strongFontSize), clsFontSetteing.strongFontStyleGet())
-
-        fntSetteing.Font = CType(TempFont.Clone, Font)
-        TempFont.Dispose()
-        fntSetteing.Color = Color.FromName(clsFontSetteing.strongFontColorName.ToString())
+        fntSetteing.Font = New Font(clsFontSetteing.strongFontName, clsFontSetteing.strongFontSize, clsFontSetteing.strongFontStyleGet())
+        fntSetteing.Color = Color.FromName(clsFontSetteing.strongFontColorName)
 
         fntSetteing.FontMustExist = True
         fntSetteing.AllowVerticalFonts = False
@@ -100,7 +92,7 @@ Module start
             clsFontSetteing.strongSet(fntSetteing.Font, fntSetteing.Color.ToString())
             frmMain.strongFont = fntSetteing.Font
             ' The colour is read back from the stored name, not taken from the dialog directly.
-            frmMain.strongColor = Color.FromName(clsFontSetteing.strongFontColorName.ToString())
+            frmMain.strongColor = Color.FromName(clsFontSetteing.strongFontColorName)
             Return True
         Else
             Return False
