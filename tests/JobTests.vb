@@ -125,7 +125,7 @@ Public Class JobTests
         Return box.SelectionFont
     End Function
 
-    ' Job 1, and the heading size that is twice the body size without a settings file.
+    ' Without a settings file, headings are also twice the body size.
     <Fact>
     Public Sub StartWithoutSettingsTakesTheFormFontInBlack()
         File.Delete(settingsPath)
@@ -140,8 +140,8 @@ Public Class JobTests
         Assert.Equal(Color.Black, start.frmMain.strongColor)
     End Sub
 
-    ' Job 2, with counters that restart under a shallower heading, ".." left plain, and a last
-    ' single-dot heading after the numbered ones.
+    ' Counters restart under a shallower heading, ".." stays plain, and the last single-dot
+    ' heading stands after the numbered ones.
     <Fact>
     Public Sub OpenNumbersTheHeadingsAndSetsThemInTheHeadingFont()
         File.Delete(settingsPath)
@@ -163,7 +163,6 @@ Public Class JobTests
         Assert.Equal(box.Font.Size, FontAt("Only").Size)
     End Sub
 
-    ' Job 3.
     <Fact>
     Public Sub SaveWritesRtfWhereTheDialogOffers()
         File.Delete(settingsPath)
@@ -192,14 +191,12 @@ Public Class JobTests
         Assert.Equal("ファイルが空なので保存してあげません。", message)
     End Sub
 
-    ' Job 4.
     <Fact>
     Public Sub ExitClosesTheWindowAndMainReturns()
         Assert.True(RunMain(Sub()
                             End Sub))
     End Sub
 
-    ' Job 5.
     <Fact>
     Public Sub BodyFontIsStoredWrittenAndApplied()
         File.Delete(settingsPath)
@@ -214,7 +211,6 @@ Public Class JobTests
         Assert.Contains("<defaultFontColorName>Olive</defaultFontColorName>", File.ReadAllText(settingsPath))
     End Sub
 
-    ' Job 6.
     <Fact>
     Public Sub HeadingFontIsStoredWrittenAndApplied()
         File.Delete(settingsPath)
@@ -246,7 +242,6 @@ Public Class JobTests
         Assert.False(File.Exists(settingsPath))
     End Sub
 
-    ' Job 7: what the font menus wrote is what the next start reads.
     <Fact>
     Public Sub NextStartReadsTheWrittenSettings()
         File.Delete(settingsPath)
@@ -266,7 +261,6 @@ Public Class JobTests
         Assert.Equal(Color.Red, start.frmMain.strongColor)
     End Sub
 
-    ' Job 8.
     <Fact>
     Public Sub InfomationShowsTheStoredFonts()
         start.clsFontSetteing.initialize(New Font("IPAGothic", 10), 10)
